@@ -543,10 +543,10 @@ Public Class Form1
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
 
-        System.Diagnostics.Process.Start(Application.StartupPath & "\pic")
+        opentarget(Application.StartupPath & "\pic")
     End Sub
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
-        System.Diagnostics.Process.Start(Application.StartupPath & "\使用说明.txt")
+        opentarget(Application.StartupPath & "\使用说明.txt")
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
@@ -573,7 +573,7 @@ Public Class Form1
     End Sub
 
     Private Sub gotoDir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles gotoDir.Click
-        System.Diagnostics.Process.Start(Application.StartupPath & "\pic\")
+        opentarget(Application.StartupPath & "\pic\")
     End Sub
 
     Private Sub 显示主菜单ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 显示主菜单ToolStripMenuItem.Click
@@ -627,7 +627,7 @@ Public Class Form1
     End Sub
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
-        System.Diagnostics.Process.Start("http://wallpaper.example")
+        opentarget("http://wallpaper.example")
     End Sub
 
 
@@ -682,13 +682,13 @@ Public Class Form1
     ''' </summary>
     Sub changejpgtobmp(ByVal jpgfilename As String)
 
-        Dim jpgfile As String = Application.StartupPath & "\pic\" & jpgfilename
+        Dim jpgfile As String = Path.Combine(Application.StartupPath, "pic", jpgfilename)
         Dim url As XmlDocument = New XmlDocument
         url.Load(Application.StartupPath & "\url.xml")
         Dim urlnav As XPathNavigator = url.CreateNavigator
         Dim newbmp As New Bitmap(jpgfile)
         Try
-            newbmp.Save(Application.StartupPath & "\wallpaper1.bmp", Imaging.ImageFormat.Bmp)
+            newbmp.Save(Path.Combine(Application.StartupPath, "wallpaper1.bmp"), Imaging.ImageFormat.Bmp)
             urlnav.MoveToChild("url", "")
             urlnav.MoveToChild("wallpaper", "")
             urlnav.SetValue(jpgfilename)
@@ -788,7 +788,7 @@ Public Class Form1
             End If
             Dim wallpaperfilename As String = ListBox1.Items(wallpaperindex)
 
-            My.Computer.FileSystem.DeleteFile(Application.StartupPath & "\pic\" & wallpaperfilename, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin)
+            Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(Application.StartupPath & "\pic\" & wallpaperfilename, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin)
             ListBox1.Items.RemoveAt(wallpaperindex)
 
             If (wallpaperindex > ListBox1.Items.Count() - 1) Then
@@ -923,10 +923,10 @@ Public Class Form1
                 strlen = Len(t)
                 Dim t1 As String = Strings.Right(t, strlen - 4)
                 Dim weburl As String = "http://" & t1
-                System.Diagnostics.Process.Start(weburl)
+                opentarget(weburl)
                 Exit Sub
             End If
-            System.Diagnostics.Process.Start("http://wallpaper.example")
+            opentarget("http://wallpaper.example")
 
         Catch ExMessage As Exception
             ToolStripStatusLabel1.Text = ExMessage.Message
@@ -936,8 +936,20 @@ Public Class Form1
 
     End Sub
 
+    ''' <summary>
+    ''' Opens a folder, a file or a web address with the desktop's opener: xdg-open on Unix, whose
+    ''' paths take / where Windows takes \.
+    ''' </summary>
+    Sub opentarget(ByVal target As String)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            System.Diagnostics.Process.Start("xdg-open", target.Replace("\", "/"))
+        Else
+            System.Diagnostics.Process.Start(target)
+        End If
+    End Sub
+
     Private Sub 浏览壁纸主页ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 浏览壁纸主页ToolStripMenuItem.Click
-        System.Diagnostics.Process.Start("http://wallpaper.example")
+        opentarget("http://wallpaper.example")
     End Sub
 
 End Class
