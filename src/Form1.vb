@@ -621,7 +621,7 @@ Public Class Form1
             netdownload("dir4", value, "4", "\pic\")
         End If
         ToolStripStatusLabel1.Text = "下载完毕"
-        My.Computer.FileSystem.DeleteFile(Application.StartupPath & "\serverimagelist.xml", Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+        Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(Application.StartupPath & "\serverimagelist.xml", Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
 
 
     End Sub
