@@ -76,6 +76,19 @@ Module Fixture
         End Using
     End Function
 
+    ''' <summary>The pictures in the order the program lists them: the folder's own order.</summary>
+    Function Listed() As String()
+        Return New DirectoryInfo(Path.Combine(Folder, "pic")).GetFiles().Select(Function(f) f.Name).ToArray()
+    End Function
+
+    ''' <summary>The picture at index is the wallpaper, named in url.xml, and its index is saved.</summary>
+    Sub Shows(ByVal index As Integer)
+        Dim name = Listed()(index)
+        Assert.Equal(Colour(name).ToArgb(), Wallpaper())
+        Assert.Equal(name, Setting("wallpaper", "url.xml"))
+        Assert.Equal(index.ToString(), Setting("wallpaperindex"))
+    End Sub
+
     ''' <summary>Runs an action that shows a message box, closes the box and returns how many were shown.</summary>
     Function ClosingMessageBoxes(ByVal action As Action) As Integer
         Dim closed = 0
