@@ -1,6 +1,3 @@
-Imports System.Drawing
-Imports System.Reflection
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>

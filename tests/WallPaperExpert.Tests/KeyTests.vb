@@ -1,5 +1,3 @@
-Imports System.Drawing
-
 Public Class KeyTests
     ''' <summary>
     ''' Real key presses reach HookProc1 through the hook that Form1_Load installs. On a bare X server the

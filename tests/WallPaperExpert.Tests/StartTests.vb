@@ -1,6 +1,3 @@
-Imports Microsoft.Win32
-Imports WallPaperExpert
-
 Public Class StartTests
     ''' <summary>The splash's tick shows the default Form1: normal on the first run, hidden in the tray after.</summary>
     <Fact>

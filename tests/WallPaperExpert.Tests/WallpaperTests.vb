@@ -1,5 +1,3 @@
-Imports WallPaperExpert
-
 Public Class WallpaperTests
     <Fact>
     Public Sub NextAndPreviousWrapAround()
