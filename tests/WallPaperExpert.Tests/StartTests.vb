@@ -52,7 +52,7 @@ Public Class StartTests
         Dim values = XDocument.Load(Path.Combine(Folder, "config.xml")).Root.Elements().Take(7).Select(Function(e) e.Value)
         Assert.Equal({"1", "1", "10", "1", "拉伸", "0", "1"}, values)
         Assert.Equal("0010000010", String.Concat(XDocument.Load(Path.Combine(Folder, "config.xml")).Descendants("checkedlistbox").Elements().Select(Function(e) e.Value)))
-        Assert.Equal(Path.Combine(Folder, "") & "\wallpaperexpert.exe", Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\Microsoft\Windows\CurrentVersion\Run", "wallpaperexpert", ""))
+        Assert.Equal(Folder & "\wallpaperexpert.exe", Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\Microsoft\Windows\CurrentVersion\Run", "wallpaperexpert", ""))
         Assert.Equal("2", Registry.GetValue("HKEY_CURRENT_USER\control panel\desktop", "wallpaperstyle", ""))
         Assert.Equal("0", Registry.GetValue("HKEY_CURRENT_USER\control panel\desktop", "tilewallpaper", ""))
         Assert.Equal(Folder & "\screensaver", Registry.GetValue("HKEY_CURRENT_USER\control panel\screen saver.slideshow", "imagedirectory", ""))
