@@ -2,7 +2,8 @@
    Built as libhookdll.so, the name under which Mono finds Lib "hookdll.dll". installhook keeps the
    callback and watches every key press and release of the X display with the RECORD extension; each
    reaches the callback as WM_KEYDOWN or WM_KEYUP with a KBDLLHOOKSTRUCT holding the Windows
-   virtual-key code. UnHook stops watching. */
+   virtual-key code (Esc, PageUp, PageDown and Home, the keys the program acts on; 0 for
+   the others). UnHook stops watching. */
 #include <X11/Xlib.h>
 #include <X11/XKBlib.h>
 #include <X11/keysym.h>
@@ -20,23 +21,11 @@ static int vk[256];
 
 static int virtualkey(KeySym s)
 {
-    if (s >= XK_a && s <= XK_z) return 'A' + (s - XK_a);
-    if (s >= XK_0 && s <= XK_9) return (int)s;
     switch (s) {
-    case XK_BackSpace: return 0x08;
-    case XK_Tab: return 0x09;
-    case XK_Return: return 0x0D;
     case XK_Escape: return 0x1B;
-    case XK_space: return 0x20;
     case XK_Prior: return 0x21;
     case XK_Next: return 0x22;
-    case XK_End: return 0x23;
     case XK_Home: return 0x24;
-    case XK_Left: return 0x25;
-    case XK_Up: return 0x26;
-    case XK_Right: return 0x27;
-    case XK_Down: return 0x28;
-    case XK_Delete: return 0x2E;
     }
     return 0;
 }
