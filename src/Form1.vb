@@ -380,8 +380,8 @@ Public Class Form1
                         writelog(serverpiccollectionlisturl & filename)
                         Continue While
                     End If
-                    ToolStripStatusLabel1.Text = "正在下载"
-                    ToolStripStatusLabel4.Text = filename
+                    setstatus(ToolStripStatusLabel1, "正在下载")
+                    setstatus(ToolStripStatusLabel4, filename)
                     My.Computer.Network.DownloadFile(serverpiccollectionlisturl & filename, localfile, "", "", False, 5000, True)
                     Dim download As StreamWriter
                     ' The name is recorded only after a successful download, so an interrupted
@@ -392,15 +392,15 @@ Public Class Form1
                     download.Close()
                     num += 1
                     totalthisprocess += 1
-                    ToolStripStatusLabel4.Text = ""
-                    ToolStripStatusLabel1.Text = ""
-                    ToolStripStatusLabel3.Text = totalthisprocess
+                    setstatus(ToolStripStatusLabel4, "")
+                    setstatus(ToolStripStatusLabel1, "")
+                    setstatus(ToolStripStatusLabel3, totalthisprocess)
                     ' Waits 2 s between downloads.
                     System.Threading.Thread.Sleep(2000)
 
 
                 Catch ExMessage As Exception
-                    ToolStripStatusLabel1.Text = ExMessage.Message
+                    setstatus(ToolStripStatusLabel1, ExMessage.Message)
                     writelog(serverpiccollectionlisturl & filename)
                     writelog(ExMessage.Message)
                     Exit Sub
@@ -620,7 +620,7 @@ Public Class Form1
         If CheckedListBox1.GetItemChecked(9) = True Then
             netdownload("dir4", value, "4", "\pic\")
         End If
-        ToolStripStatusLabel1.Text = "下载完毕"
+        setstatus(ToolStripStatusLabel1, "下载完毕")
         Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(Application.StartupPath & "\serverimagelist.xml", Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
 
 
@@ -934,6 +934,15 @@ Public Class Form1
         End Try
 
 
+    End Sub
+
+    ''' <summary>Sets a status label from the download thread on the UI thread.</summary>
+    Sub setstatus(ByVal label As ToolStripStatusLabel, ByVal text As String)
+        If InvokeRequired Then
+            Invoke(New Action(Of ToolStripStatusLabel, String)(AddressOf setstatus), label, text)
+        Else
+            label.Text = text
+        End If
     End Sub
 
     ''' <summary>

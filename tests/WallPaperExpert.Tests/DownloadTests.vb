@@ -27,12 +27,24 @@ Public Class WallpaperServer
 End Class
 
 Public Class DownloadTests
-    Implements IClassFixture(Of WallpaperServer)
+    Implements IClassFixture(Of WallpaperServer), IDisposable
     Private ReadOnly server As WallpaperServer
+    Private ReadOnly errors As New List(Of Exception)
 
     Public Sub New(ByVal server As WallpaperServer)
         Me.server = server
         Reset()
+        AddHandler Application.ThreadException, AddressOf Failed
+    End Sub
+
+    ''' <summary>An exception on the UI thread, such as a paint broken by a write from the download thread.</summary>
+    Private Sub Failed(ByVal sender As Object, ByVal e As Threading.ThreadExceptionEventArgs)
+        errors.Add(e.Exception)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        RemoveHandler Application.ThreadException, AddressOf Failed
+        Assert.Empty(errors)
     End Sub
 
     Private Function Files(ByVal folderName As String) As String()
