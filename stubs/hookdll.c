@@ -3,7 +3,9 @@
    callback and watches every key press and release of the X display with the RECORD extension; each
    reaches the callback as WM_KEYDOWN or WM_KEYUP with a KBDLLHOOKSTRUCT holding the Windows
    virtual-key code (Esc, PageUp, PageDown and Home, the keys the program acts on; 0 for
-   the others). UnHook stops watching. */
+   the others). The watching thread never calls the program itself: each event reaches the callback
+   on a short thread of its own, which the watching thread joins, so that the program's exit does
+   not wait for the watching thread. UnHook stops watching. */
 #include <X11/Xlib.h>
 #include <X11/XKBlib.h>
 #include <X11/keysym.h>
@@ -30,13 +32,25 @@ static int virtualkey(KeySym s)
     return 0;
 }
 
+typedef struct { unsigned long message; KBDLLHOOKSTRUCT ks; } KeyEvent;
+
+static void *deliver(void *event)
+{
+    KeyEvent *e = event;
+    callback(e->message, &e->ks);
+    return NULL;
+}
+
 static void on_record(XPointer unused, XRecordInterceptData *d)
 {
     if (d->category == XRecordFromServer && callback) {
         int type = d->data[0] & 0x7f, code = d->data[1];
         if (type == KeyPress || type == KeyRelease) {
-            KBDLLHOOKSTRUCT ks = { vk[code], code, type == KeyRelease ? 0x80 : 0, (int)d->server_time, 0 };
-            callback(type == KeyPress ? 0x100 : 0x101, &ks);
+            KeyEvent e = { type == KeyPress ? 0x100 : 0x101,
+                           { vk[code], code, type == KeyRelease ? 0x80 : 0, (int)d->server_time, 0 } };
+            pthread_t t;
+            if (pthread_create(&t, NULL, deliver, &e) == 0)
+                pthread_join(t, NULL);
         }
     }
     XRecordFreeData(d);
