@@ -16,7 +16,7 @@ Imports System.Runtime.InteropServices
 ''' </summary>
 Public Class Form1
     Private Declare Auto Function SystemParametersInfo Lib "user32.dll" Alias "SystemParametersInfo" (ByVal uAction As Integer, ByVal uParam As Integer, ByVal lpvParam As String, ByVal fuWinIni As Integer) As Integer
-    Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As Long, ByVal wMsg As Long, ByVal wParam As Long, ByVal lParam As Long) As Long
+    Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As IntPtr
     '声明windowsapi的SystemParametersInfo参数
     Const SPI_SETDESKWALLPAPER = &H14
     Const SPIF_UPDATEINIFILE = &H1

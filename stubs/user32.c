@@ -7,6 +7,7 @@
 #include <X11/Xlib.h>
 #include <X11/Xatom.h>
 #include <stdio.h>
+#include <stdint.h>
 #include <string.h>
 
 #define SPI_SETDESKWALLPAPER 0x14
@@ -19,7 +20,7 @@ int SystemParametersInfo(int action, int param, const char *value, int winini)
     return 1;
 }
 
-long SendMessageA(long hwnd, long message, long wparam, long lparam)
+intptr_t SendMessageA(intptr_t hwnd, unsigned int message, intptr_t wparam, intptr_t lparam)
 {
     return 0;
 }
