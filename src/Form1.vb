@@ -146,13 +146,23 @@ Public Class Form1
 
 
         Dim myxpathdoc As XPathDocument
-        Using listreader As XmlReader = XmlReader.Create(Application.StartupPath & "\serverimagelist.xml")
-            myxpathdoc = New XPathDocument(listreader)
-        End Using
-        Dim myXpathNav As XPathNavigator = myxpathdoc.CreateNavigator
-        myXpathNav.MoveToChild("root", "")
-        myXpathNav.MoveToChild("MaxDownLoad", "")
-        totalpicnum = myXpathNav.Value
+        Dim myXpathNav As XPathNavigator
+        Try
+            Using listreader As XmlReader = XmlReader.Create(Application.StartupPath & "\serverimagelist.xml")
+                myxpathdoc = New XPathDocument(listreader)
+            End Using
+            myXpathNav = myxpathdoc.CreateNavigator
+            myXpathNav.MoveToChild("root", "")
+            myXpathNav.MoveToChild("MaxDownLoad", "")
+            totalpicnum = myXpathNav.Value
+        Catch ExMessage As Exception
+            ' A truncated list or a count that is not a number: as when the list can't be had.
+            writelog(ExMessage.Message)
+            ToolStripStatusLabel1.Text = ExMessage.Message
+            Timer1.Enabled = True
+            Button5.Enabled = True
+            Exit Sub
+        End Try
         'read page item config
         Dim configdoc As XPathDocument = New XPathDocument(Application.StartupPath & "\config.xml")
         Dim configNav As XPathNavigator = configdoc.CreateNavigator
