@@ -482,7 +482,7 @@ Public Class Form1
 
             ' When unchecked, the Run value is set to an empty string rather than removed.
             If CheckBox2.CheckState <> 0 Then
-                My.Computer.Registry.CurrentUser.CreateSubKey("HKEY_CURRENT_USER\SOFTWARE\Microsoft\Windows\CurrentVersion\Run\wallpaperexpert")
+                My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run").Close()
                 My.Computer.Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\Microsoft\Windows\CurrentVersion\Run\", "wallpaperexpert", Application.StartupPath & "\wallpaperexpert.exe")
             Else
                 My.Computer.Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\Microsoft\Windows\CurrentVersion\Run\", "wallpaperexpert", "")
