@@ -600,34 +600,34 @@ Public Class Form1
     ''' </summary>
     Private Sub BackgroundWorker1_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
         netdownload("dir1", 1000, "1", "\pic\")
-        If CheckedListBox1.GetItemChecked(0) = True Then
+        If itemchecked(0) = True Then
             netdownload("dir2", value, "2", "\pic\")
         End If
-        If CheckedListBox1.GetItemChecked(1) = True Then
+        If itemchecked(1) = True Then
             netdownload("dir9", value, "9", "\pic\")
         End If
-        If CheckedListBox1.GetItemChecked(2) = True Then
+        If itemchecked(2) = True Then
             netdownload("dir11", value, "11", "\screensaver\")
         End If
-        If CheckedListBox1.GetItemChecked(3) = True Then
+        If itemchecked(3) = True Then
             netdownload("dir10", value, "10", "\pic\")
         End If
-        If CheckedListBox1.GetItemChecked(4) = True Then
+        If itemchecked(4) = True Then
             netdownload("dir5", value, "5", "\pic\")
         End If
-        If CheckedListBox1.GetItemChecked(5) = True Then
+        If itemchecked(5) = True Then
             netdownload("dir6", value, "6", "\pic\")
         End If
-        If CheckedListBox1.GetItemChecked(6) = True Then
+        If itemchecked(6) = True Then
             netdownload("dir8", value, "8", "\pic\")
         End If
-        If CheckedListBox1.GetItemChecked(7) = True Then
+        If itemchecked(7) = True Then
             netdownload("dir7", value, "7", "\pic\")
         End If
-        If CheckedListBox1.GetItemChecked(8) = True Then
+        If itemchecked(8) = True Then
             netdownload("dir3", value, "3", "\pic\")
         End If
-        If CheckedListBox1.GetItemChecked(9) = True Then
+        If itemchecked(9) = True Then
             netdownload("dir4", value, "4", "\pic\")
         End If
         setstatus(ToolStripStatusLabel1, "下载完毕")
@@ -954,6 +954,15 @@ Public Class Form1
             label.Text = text
         End If
     End Sub
+
+    ''' <summary>Reads a category's check box for the download thread on the UI thread.</summary>
+    Function itemchecked(ByVal index As Integer) As Boolean
+        If InvokeRequired Then
+            Return Invoke(New Func(Of Integer, Boolean)(AddressOf itemchecked), index)
+        Else
+            Return CheckedListBox1.GetItemChecked(index)
+        End If
+    End Function
 
     ''' <summary>
     ''' Opens a folder, a file or a web address with the desktop's opener: xdg-open on Unix, whose
