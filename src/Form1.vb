@@ -821,11 +821,12 @@ Public Class Form1
 
     End Sub
     ''' <summary>
-    ''' Appends and never clears; every caller clears ListBox1 after use. wallpaperindex is a
-    ''' position in this list, so it stays on the same picture only while the pic folder is
-    ''' unchanged.
+    ''' Rebuilds the list from the folder, so a list left by a change that failed is not added to.
+    ''' wallpaperindex is a position in this list, so it stays on the same picture only while the
+    ''' pic folder is unchanged.
     ''' </summary>
     Sub listboxadditem()
+        ListBox1.Items.Clear()
         Dim di As DirectoryInfo = New DirectoryInfo(Application.StartupPath & "\pic\")
         Dim filelist() As FileInfo = di.GetFiles()
         Dim fi As FileInfo
