@@ -87,18 +87,18 @@ Public Class Form1
             '安装键盘钩子
             Static tmphook As HookProc
             tmphook = AddressOf HookProc1
-            Dim flag As Integer = CInt(installhook(tmphook))
+            installhook(tmphook)
             ' listboxadditem and netdownload expect these folders to exist.
             Dim picdirpath As String = Application.StartupPath & "\pic"
             If (System.IO.Directory.Exists(picdirpath)) Then
             Else
-                Dim mydir As DirectoryInfo = System.IO.Directory.CreateDirectory(picdirpath)
+                System.IO.Directory.CreateDirectory(picdirpath)
             End If
 
             Dim screensaverdirpath As String = Application.StartupPath & "\screensaver"
             If (System.IO.Directory.Exists(screensaverdirpath)) Then
             Else
-                Dim mydir1 As DirectoryInfo = System.IO.Directory.CreateDirectory(screensaverdirpath)
+                System.IO.Directory.CreateDirectory(screensaverdirpath)
             End If
         Catch ExMessage As Exception
             ToolStripStatusLabel1.Text = ExMessage.Message
@@ -382,7 +382,7 @@ Public Class Form1
                 '在从列表更新中下载不是选中的图片
 
                 Try
-                    Dim localfile As String = Application.StartupPath & "" & localsubdir & filename
+                    Dim localfile As String = Application.StartupPath & localsubdir & filename
                     ' Rejects names that resolve outside the target folder, for example ones
                     ' containing "..\". These are logged and not written to download.txt, so they
                     ' are checked again on every run.
@@ -859,7 +859,6 @@ Public Class Form1
             If m = KEYACTION.ACTION_KEYUP Then
                 Dim key As KBDLLHOOKSTRUCT
                 key = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ks, key.GetType), KBDLLHOOKSTRUCT)
-                Dim keyvalue As Integer = key.vkCode
 
                 Select Case key.vkCode
                     Case Keys.Escape
