@@ -325,17 +325,17 @@ Public Class Form1
     ''' </summary>
     Function checkDownload(ByVal serverfile As String) As Boolean
         Dim IsExist As Integer = 0
-        Dim ftp As String
+        Dim downloadedname As String
         Using sr As StreamReader = New StreamReader(Application.StartupPath & "\download.txt")
             Do
                 Application.DoEvents()
-                ftp = sr.ReadLine
-                If serverfile = ftp Then
+                downloadedname = sr.ReadLine
+                If serverfile = downloadedname Then
                     IsExist = 1
                     Exit Do
                 End If
 
-            Loop Until ftp Is Nothing
+            Loop Until downloadedname Is Nothing
             sr.Close()
         End Using
         If IsExist = 1 Then
@@ -374,7 +374,7 @@ Public Class Form1
         ' value gives 26 characters, then 19.
         Dim t As String = Strings.Left(imagelistnav.Value, strlen - 4)
         strlen = Len(t)
-        Dim donwloadwebdir As String = Strings.Right(t, strlen - 7)
+        Dim downloadwebdir As String = Strings.Right(t, strlen - 7)
 
         While imagelistnav.MoveToNext()
             filename = imagelistnav.Value
@@ -925,11 +925,11 @@ Public Class Form1
             Dim filenav As XPathNavigator = url.CreateNavigator
             filenav.MoveToChild("url", "")
             filenav.MoveToChild("wallpaper", "")
-            Dim ususrl As String = filenav.Value
-            Dim webhead As String = Strings.Left(ususrl, 4)
+            Dim wallpaperurl As String = filenav.Value
+            Dim webhead As String = Strings.Left(wallpaperurl, 4)
             If webhead = "http" Then
-                Dim strlen As Integer = Len(ususrl)
-                Dim t As String = Strings.Left(ususrl, strlen - 4)
+                Dim strlen As Integer = Len(wallpaperurl)
+                Dim t As String = Strings.Left(wallpaperurl, strlen - 4)
                 strlen = Len(t)
                 Dim t1 As String = Strings.Right(t, strlen - 4)
                 Dim weburl As String = "http://" & t1
