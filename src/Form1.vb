@@ -481,7 +481,7 @@ Public Class Form1
             ComboBox2.Text = ComboBox2.SelectedItem
 
             ' When unchecked, the Run value is set to an empty string rather than removed.
-            If CheckBox2.CheckState <> 0 Then
+            If CheckBox2.CheckState <> CheckState.Unchecked Then
                 My.Computer.Registry.CurrentUser.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run").Close()
                 My.Computer.Registry.SetValue("HKEY_CURRENT_USER\SOFTWARE\Microsoft\Windows\CurrentVersion\Run\", "wallpaperexpert", Application.StartupPath & "\wallpaperexpert.exe")
             Else
@@ -505,7 +505,7 @@ Public Class Form1
 
             myxpathnav.MoveToNext("screensaver", "")
             myxpathnav.SetValue(CheckBox3.CheckState)
-            If CheckBox3.CheckState <> 0 Then
+            If CheckBox3.CheckState <> CheckState.Unchecked Then
                 My.Computer.Registry.SetValue("HKEY_CURRENT_USER\control panel\screen saver.slideshow\", "imagedirectory", Application.StartupPath & "\screensaver")
 
             End If
