@@ -864,8 +864,7 @@ Public Class Form1
                     Case Keys.Escape
                         '消除
                         Dim 这是窗体句柄 As Integer = GetForegroundWindow()
-                        ' The capacity reuses WM_KEYDOWN's value, &H100 = 256 characters.
-                        Dim 这是窗体标题 As New System.Text.StringBuilder(WM_KEYDOWN) '定义变量
+                        Dim 这是窗体标题 As New System.Text.StringBuilder(256) '定义变量
                         GetWindowText(这是窗体句柄, 这是窗体标题, 这是窗体标题.Capacity + 1)   '填充
                         If 这是窗体标题.ToString = "" Then
                             PictureDel()
@@ -873,7 +872,7 @@ Public Class Form1
 
                     Case Keys.PageUp
                         Dim 这是窗体句柄 As Integer = GetForegroundWindow()
-                        Dim 这是窗体标题 As New System.Text.StringBuilder(WM_KEYDOWN) '定义变量
+                        Dim 这是窗体标题 As New System.Text.StringBuilder(256) '定义变量
                         GetWindowText(这是窗体句柄, 这是窗体标题, 这是窗体标题.Capacity + 1)   '填充
                         If 这是窗体标题.ToString = "" Then
                             PictureShowPre()
@@ -881,14 +880,14 @@ Public Class Form1
 
                     Case Keys.PageDown
                         Dim 这是窗体句柄 As Integer = GetForegroundWindow()
-                        Dim 这是窗体标题 As New System.Text.StringBuilder(WM_KEYDOWN) '定义变量
+                        Dim 这是窗体标题 As New System.Text.StringBuilder(256) '定义变量
                         GetWindowText(这是窗体句柄, 这是窗体标题, 这是窗体标题.Capacity + 1)   '填充
                         If 这是窗体标题.ToString = "" Then
                             PictureShowNext()
                         End If
                     Case Keys.Home
                         Dim 这是窗体句柄 As Integer = GetForegroundWindow()
-                        Dim 这是窗体标题 As New System.Text.StringBuilder(WM_KEYDOWN) '定义变量
+                        Dim 这是窗体标题 As New System.Text.StringBuilder(256) '定义变量
                         GetWindowText(这是窗体句柄, 这是窗体标题, 这是窗体标题.Capacity + 1)   '填充
                         If 这是窗体标题.ToString = "" Then
                             gotourl()
