@@ -72,7 +72,7 @@ Public Class Form1
     ''' Persisted in config.xml between runs.
     ''' </summary>
     Dim wallpaperindex As Integer '顺序下一张的索引
-    Dim value As Single
+    Dim categorylimit As Single
     Dim totalthisprocess As Integer '本次运行下载图片的个数
 
 
@@ -224,7 +224,7 @@ Public Class Form1
         Else
             ' Per-category limit. For example, 100 / 3 = 33.33, and netdownload stops once num
             ' exceeds it, so up to 34 new files per category.
-            value = totalpicnum / totalchoice
+            categorylimit = totalpicnum / totalchoice
 
             ' The navigator is still on MaxDownLoad, so message must be a later sibling.
             myXpathNav.MoveToNext("message", "")
@@ -357,7 +357,7 @@ Public Class Form1
     ''' must start and end with a backslash. Each sibling after server holds one file name. The
     ''' first failure ends this category.
     ''' </summary>
-    Public Sub netdownload(ByVal dir As String, ByVal value As Double, ByVal serversubdir As String, ByVal localsubdir As String)
+    Public Sub netdownload(ByVal dir As String, ByVal categorylimit As Double, ByVal serversubdir As String, ByVal localsubdir As String)
         Dim num As Integer
         Dim imagelist As XPathDocument
         Using imagelistreader As XmlReader = XmlReader.Create(Application.StartupPath & "\serverimagelist.xml")
@@ -419,7 +419,7 @@ Public Class Form1
             End If
 
             ' Checked after every list entry, including entries skipped as already downloaded.
-            If num > value Then
+            If num > categorylimit Then
                 Exit While
             End If
         End While
@@ -601,34 +601,34 @@ Public Class Form1
     Private Sub BackgroundWorker1_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
         netdownload("dir1", 1000, "1", "\pic\")
         If itemchecked(0) = True Then
-            netdownload("dir2", value, "2", "\pic\")
+            netdownload("dir2", categorylimit, "2", "\pic\")
         End If
         If itemchecked(1) = True Then
-            netdownload("dir9", value, "9", "\pic\")
+            netdownload("dir9", categorylimit, "9", "\pic\")
         End If
         If itemchecked(2) = True Then
-            netdownload("dir11", value, "11", "\screensaver\")
+            netdownload("dir11", categorylimit, "11", "\screensaver\")
         End If
         If itemchecked(3) = True Then
-            netdownload("dir10", value, "10", "\pic\")
+            netdownload("dir10", categorylimit, "10", "\pic\")
         End If
         If itemchecked(4) = True Then
-            netdownload("dir5", value, "5", "\pic\")
+            netdownload("dir5", categorylimit, "5", "\pic\")
         End If
         If itemchecked(5) = True Then
-            netdownload("dir6", value, "6", "\pic\")
+            netdownload("dir6", categorylimit, "6", "\pic\")
         End If
         If itemchecked(6) = True Then
-            netdownload("dir8", value, "8", "\pic\")
+            netdownload("dir8", categorylimit, "8", "\pic\")
         End If
         If itemchecked(7) = True Then
-            netdownload("dir7", value, "7", "\pic\")
+            netdownload("dir7", categorylimit, "7", "\pic\")
         End If
         If itemchecked(8) = True Then
-            netdownload("dir3", value, "3", "\pic\")
+            netdownload("dir3", categorylimit, "3", "\pic\")
         End If
         If itemchecked(9) = True Then
-            netdownload("dir4", value, "4", "\pic\")
+            netdownload("dir4", categorylimit, "4", "\pic\")
         End If
         setstatus(ToolStripStatusLabel1, "下载完毕")
         Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(Application.StartupPath & "\serverimagelist.xml", Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
